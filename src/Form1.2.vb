@@ -206,6 +206,8 @@ Partial Public Class Form1
 
         Dim rv As Integer
 
+        ' Each device sets these afresh, so nothing of an earlier connection carries over.
+        ECRType = False : WithoutHeaderButtons = False : CPL = 48
 
         rv = SerPort.Command_Request("a/", Reply)
 
@@ -220,10 +222,9 @@ Partial Public Class Form1
                 ecr = MatchDevice(modelsplit(3).Substring(0, 3), ecraprov)
                 Aprovald.Text = ecraprov
                 ProductRef.Text = ecr
-                ' The serial shown is the three-letter prefix followed by the whole field. For
-                ' example, "DCD12345678" gives "DCDDCD12345678".
-                Serial.Text = modelsplit(3).Substring(0, 3) & modelsplit(3)
-                SerialNo = modelsplit(3).Substring(0, 3) & modelsplit(3)
+                ' The serial is shown as the device gives it, prefix included: "DCD12345678".
+                Serial.Text = modelsplit(3)
+                SerialNo = modelsplit(3)
                 TabPage1.Text = SerialNo
 
                 SerPort.Command_Request("v/", ecrfwver)
@@ -240,7 +241,7 @@ Partial Public Class Form1
                     ProductRef.Text = Trim(modelsplit(1))
                     Version.Text = modelsplit(2)
 
-                    ' Models not listed leave CPL at whatever value it already had.
+                    ' Models not listed keep the 48 that FindModel starts from.
                     If (Trim(modelsplit(1)) = "NCR6011") Or (Trim(modelsplit(1)) = "WINCTH320") Or (Trim(modelsplit(1)) = "MF-EJ320B") Then
                         CPL = 44
                     ElseIf (Trim(modelsplit(1)) = "TEPSON6000NET3") Then
@@ -397,8 +398,6 @@ Partial Public Class Form1
             Case "GBB"
 
                 APROV = ecrApr(9) : res = NewecrNames(9)
-                ' Nothing in this class sets WithoutHeaderButtons back to False. Once a prefix
-                ' sets it, it stays set for later connections in this session.
                 WithoutHeaderButtons = True
 
             Case "GAA"
@@ -566,6 +565,12 @@ Partial Public Class Form1
                     Button2.Enabled = False
 
                 Else
+
+                    GroupBox2.Visible = True
+                    Button7.Enabled = True
+                    Button5.Enabled = True
+                    Button3.Enabled = True
+                    Button2.Enabled = True
 
                     If ECRType Then
 

@@ -17,7 +17,9 @@ Module FiscalDevice
 
     Const STX As Byte = 2, ETX As Byte = 3, ENQ As Byte = 5, ACK As Byte = 6, NAK As Byte = &H15
 
-    Private Port As FileStream
+    ' One stream a direction: a FileStream read on one thread and written on another sends its
+    ' read buffer back out.
+    Private Port, PortIn As FileStream
     Private ReadOnly Incoming As New BlockingCollection(Of Byte)
     Private ReadOnly Latin As Encoding = Encoding.GetEncoding(28591)
     Private Family As String = "S"
@@ -25,6 +27,7 @@ Module FiscalDevice
     Private Model As String = "FISCAL BOX DM 2000"
     Private Const Version As String = "1.00"
     Private NoiseIn, NoiseOut As Boolean
+    Private Held As Integer = -1
 
     Private Header() As String = {"1", "", "1", "", "1", "", "1", "", "1", "", "1", "", "1", "", "1", ""}
     Private Rates() As String = {"6.00", "13.00", "23.00", "36.00", "0.00"}
@@ -53,7 +56,8 @@ Module FiscalDevice
         For k = 0 To 7
             Records(k) = New List(Of String())
         Next
-        Port = New FileStream(args(0), FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
+        PortIn = New FileStream(args(0), FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
+        Port = New FileStream(args(0), FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
         Dim reader As New Threading.Thread(AddressOf ReadPort) With {.IsBackground = True}
         reader.Start()
         Dim keypad As New Threading.Thread(AddressOf ReadKeypad) With {.IsBackground = True}
@@ -63,9 +67,9 @@ Module FiscalDevice
             Select Case NextByte(-1)
                 Case ENQ
                     Send(ACK)
-                    Exchange()
                 Case STX
-                    ShowDisplay()
+                    Dim first As Integer = NextByte(500)
+                    If first = 0 OrElse first = 1 Then ShowDisplay(first) Else Request(first)
                 Case 16
                     ' The status query 16, 4, 1: paper present, printer on line.
                     If NextByte(500) = 4 AndAlso NextByte(500) = 1 Then Send(&H12)
@@ -75,7 +79,7 @@ Module FiscalDevice
 
     Private Sub ReadPort()
         Do
-            Dim b As Integer = Port.ReadByte()
+            Dim b As Integer = PortIn.ReadByte()
             If b < 0 Then Exit Do
             Incoming.Add(CByte(b))
         Loop
@@ -101,6 +105,11 @@ Module FiscalDevice
     ''' <summary>Next byte from the host, or -1 when none comes within timeout ms (-1: wait).</summary>
     Private Function NextByte(ByVal timeout As Integer) As Integer
         Dim b As Byte
+        If Held >= 0 Then
+            b = CByte(Held)
+            Held = -1
+            Return b
+        End If
         If Incoming.TryTake(b, timeout) Then Return b
         Return -1
     End Function
@@ -120,44 +129,30 @@ Module FiscalDevice
         Return sum Mod 100
     End Function
 
-    ''' <summary>Bytes up to ETX after the next STX, or Nothing when the host stops sending.</summary>
-    Private Function ReadFrame() As List(Of Byte)
-        Dim b As Integer
-        Do
-            b = NextByte(3000)
-            If b = ENQ Then Send(ACK)
-            If b < 0 Then Return Nothing
-        Loop Until b = STX
+    ''' <summary>A request frame after STX: payload and two checksum digits up to ETX,
+    ''' acknowledged and answered, or refused with NAK for the host to send again.</summary>
+    Private Sub Request(ByVal first As Integer)
         Dim frame As New List(Of Byte)
-        Do
-            b = NextByte(3000)
-            If b < 0 Then Return Nothing
-            If b = ETX Then Return frame
+        Dim b As Integer = first
+        While b >= 0 AndAlso b <> ETX
             frame.Add(CByte(b))
-        Loop
-    End Function
-
-    ''' <summary>A request frame (payload and two checksum digits), acknowledged and answered.</summary>
-    Private Sub Exchange()
-        For attempt = 1 To 3
-            Dim frame As List(Of Byte) = ReadFrame()
-            If frame Is Nothing OrElse frame.Count < 2 Then Exit Sub
-            Dim data() As Byte = frame.ToArray
-            If NoiseIn OrElse CheckSum(data, data.Length - 2) <> Val(Latin.GetString(data, data.Length - 2, 2)) Then
-                NoiseIn = False
-                Console.WriteLine("request refused: checksum")
-                Send(NAK)
-            Else
-                Send(ACK)
-                Dim command As String = Latin.GetString(data, 0, data.Length - 2)
-                Console.WriteLine("< " & command)
-                Answer(Execute(command))
-                Exit Sub
-            End If
-        Next
+            b = NextByte(500)
+        End While
+        Dim data() As Byte = frame.ToArray
+        If b < 0 OrElse data.Length < 2 OrElse NoiseIn OrElse CheckSum(data, data.Length - 2) <> Val(Latin.GetString(data, data.Length - 2, 2)) Then
+            NoiseIn = False
+            Console.WriteLine("request refused: checksum")
+            Send(NAK)
+            Exit Sub
+        End If
+        Send(ACK)
+        Dim command As String = Latin.GetString(data, 0, data.Length - 2)
+        Console.WriteLine("< " & command)
+        Answer(Execute(command))
     End Sub
 
-    ''' <summary>Sends the reply frame, again on NAK, up to three times.</summary>
+    ''' <summary>Sends the reply frame, again on NAK, up to three times. The host's ACK ends the
+    ''' exchange; any other byte already begins the next one and is kept for it.</summary>
     Private Sub Answer(ByVal body As String)
         Console.WriteLine("> " & body)
         Dim data() As Byte = Latin.GetBytes(body & "/")
@@ -168,14 +163,17 @@ Module FiscalDevice
             Send(STX)
             Send(sent)
             Send(check(0), check(1), ETX)
-            If NextByte(1000) <> NAK Then Exit Sub
+            Dim b As Integer = NextByte(1000)
+            If b <> NAK Then
+                If b <> ACK Then Held = b
+                Exit Sub
+            End If
             Console.WriteLine("reply refused: checksum")
         Next
     End Sub
 
     ''' <summary>The customer display: line number, text in code page 737 padded to 16, ETX.</summary>
-    Private Sub ShowDisplay()
-        Dim line As Integer = NextByte(500)
+    Private Sub ShowDisplay(ByVal line As Integer)
         Dim text As New List(Of Byte)
         Dim b As Integer = NextByte(500)
         While b >= 0 AndAlso b <> ETX
