@@ -846,6 +846,8 @@ redo:
                             fstream.Close()
                             StatusLbl.Text = "Zreport Succesfully created"
                             exitflag = False
+                            sha1new.TransformFinalBlock(New Byte() {}, 0, 0)
+                            sigstring = BitConverter.ToString(sha1new.Hash).Replace("-", "")
 
                             ' Yes sends "x/2/0/" and No sends "x/5/0/". The reply code is not
                             ' checked.
@@ -869,6 +871,11 @@ redo:
                                 fstream.Write(Zinfo(4))
 
                             End If
+
+                            ' What is written also goes into the SHA-1 of the Z data, the signature
+                            ' asked about when the last file ends.
+                            fhash = System.Text.Encoding.Default.GetBytes(Zinfo(4))
+                            sha1new.TransformBlock(fhash, 0, fhash.Length, fhash, 0)
 
                         Case Else
 

@@ -187,12 +187,12 @@ Partial Public Class Form1
                 tempStr = tempStr & "=====================================================================================================" & vbCrLf
                 tempStr = tempStr & "                                            ΥΠΟΓΡΑΦΕΣ ΗΜΕΡΑΣ                                         " & vbCrLf
                 tempStr = tempStr & "=====================================================================================================" & vbCrLf
-                tempStr = tempStr & String.Format("ΚΑΤΑΧΩΡΗΘΗΚΑΝ          :{0}{1}", LineArray(29), vbCrLf)
-                tempStr = tempStr & String.Format("ΜΕΓΙΣΤΟ ΑΠΟΘΗΚΕΥΣΗΣ    :{0}{1}", LineArray(30), vbCrLf)
-                tempStr = tempStr & String.Format("ΚΑΤΕΣΤΡΑΜΕΝΕΣ ΕΓΓΡΑΦΕΣ :{0}{1}", LineArray(31), vbCrLf)
-                tempStr = tempStr & String.Format("ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :{0}{1}", LineArray(32), vbCrLf)
+                tempStr = tempStr & String.Format("ΚΑΤΑΧΩΡΗΘΗΚΑΝ          :{0}{1}", LineArray(34), vbCrLf)
+                tempStr = tempStr & String.Format("ΜΕΓΙΣΤΟ ΑΠΟΘΗΚΕΥΣΗΣ    :{0}{1}", LineArray(35), vbCrLf)
+                tempStr = tempStr & String.Format("ΚΑΤΕΣΤΡΑΜΕΝΕΣ ΕΓΓΡΑΦΕΣ :{0}{1}", LineArray(36), vbCrLf)
+                tempStr = tempStr & String.Format("ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :{0}{1}", LineArray(37), vbCrLf)
                 tempStr = tempStr & "--                                                                                                 --" & vbCrLf
-                For i = 0 To CInt(Val(LineArray(29)) - 1)
+                For i = 0 To CInt(Val(LineArray(34)) - 1)
                     RetVal = SerPort.Command_Request(String.Format("r/6/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)
@@ -213,12 +213,12 @@ Partial Public Class Form1
                 tempStr = tempStr & "=====================================================================================================" & vbCrLf
                 tempStr = tempStr & "                                            ΜΕΤΑΦΟΡΕΣ ΑΡΧΕΙΩΝ ΟΚ                                        " & vbCrLf
                 tempStr = tempStr & "=====================================================================================================" & vbCrLf
-                tempStr = tempStr & String.Format("ΚΑΤΑΧΩΡΗΘΗΚΑΝ          :{0}{1}", LineArray(34), vbCrLf)
-                tempStr = tempStr & String.Format("ΜΕΓΙΣΤΟ ΑΠΟΘΗΚΕΥΣΗΣ    :{0}{1}", LineArray(35), vbCrLf)
-                tempStr = tempStr & String.Format("ΚΑΤΕΣΤΡΑΜΕΝΕΣ ΕΓΓΡΑΦΕΣ :{0}{1}", LineArray(36), vbCrLf)
-                tempStr = tempStr & String.Format("ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :{0}{1}", LineArray(37), vbCrLf)
+                tempStr = tempStr & String.Format("ΚΑΤΑΧΩΡΗΘΗΚΑΝ          :{0}{1}", LineArray(39), vbCrLf)
+                tempStr = tempStr & String.Format("ΜΕΓΙΣΤΟ ΑΠΟΘΗΚΕΥΣΗΣ    :{0}{1}", LineArray(40), vbCrLf)
+                tempStr = tempStr & String.Format("ΚΑΤΕΣΤΡΑΜΕΝΕΣ ΕΓΓΡΑΦΕΣ :{0}{1}", LineArray(41), vbCrLf)
+                tempStr = tempStr & String.Format("ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :{0}{1}", LineArray(42), vbCrLf)
                 tempStr = tempStr & "--                                                                                                 --" & vbCrLf
-                For i = 0 To CInt(Val(LineArray(34)) - 1)
+                For i = 0 To CInt(Val(LineArray(39)) - 1)
                     RetVal = SerPort.Command_Request(String.Format("r/7/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)

@@ -263,9 +263,11 @@ Module FiscalDevice
             Case "x"
                 Return EcrCommand(f(1))
             Case "g"
+                ' Each type's block: type, stored, room for, corrupt, valid.
+                Dim room() As Integer = If(Family = "E", {50, 20, 100, 0, 30, 1800, 3650, 7300}, {50, 20, 100, 30, 1800, 3650, 3650, 1000})
                 Dim summary As New List(Of String)
                 For k = 0 To 7
-                    summary.AddRange({k.ToString, Records(k).Count.ToString, If(k = 4 OrElse k = 5, "3650", "200"), "0", Records(k).Count.ToString})
+                    summary.AddRange({k.ToString, Records(k).Count.ToString, room(k).ToString, "0", Records(k).Count.ToString})
                 Next
                 Return Reply(summary.ToArray)
             Case "r"

@@ -77,14 +77,15 @@ Friend Class Dialogs
     End Sub
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-        For Each open As Form In Application.OpenForms
+        For Each open As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not open.Modal OrElse Not open.Visible Then Continue For
             If TypeOf open Is FMreport Then
                 Report = DirectCast(open, FMreport).TextBox1.Text
                 open.DialogResult = DialogResult.Cancel
             Else
-                Said.Add(CStr(open.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(open)))
-                open.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
+                Dim text As FieldInfo = open.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Said.Add(If(text Is Nothing, open.Text, CStr(text.GetValue(open))))
+                open.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.Cancel)
             End If
             Exit For
         Next
@@ -110,6 +111,18 @@ Friend Module Program
     Public Sub Press(ByVal button As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
     End Sub
+
+    ''' <summary>A keypad sale of one department line, paid in cash and closed.</summary>
+    Public Sub Sell(ByVal form As Form1, ByVal amount As String)
+        form.TextBox6.Text = amount
+        Press(form.Button30)
+        Press(form.Button16)
+    End Sub
+
+    ''' <summary>A serial number no earlier run has used, so that report files are new.</summary>
+    Public Function NewSerial(ByVal prefix As String) As String
+        Return prefix & Now.ToString("HHmmssff")
+    End Function
 
     ''' <summary>The form's protocol control, which the form keeps private.</summary>
     Public Function Link(ByVal form As Form1) As Rs232ZenlavexProtocol
