@@ -147,8 +147,12 @@ Module FiscalDevice
         End If
         Send(ACK)
         Dim command As String = Latin.GetString(data, 0, data.Length - 2)
-        Console.WriteLine("< " & command)
-        Answer(Execute(command))
+        Console.WriteLine("< " & Encoding.UTF8.GetString(data, 0, data.Length - 2))
+        Try
+            Answer(Execute(command))
+        Catch ex As IndexOutOfRangeException
+            Answer(Refuse(1))
+        End Try
     End Sub
 
     ''' <summary>Sends the reply frame, again on NAK, up to three times. The host's ACK ends the
@@ -306,7 +310,7 @@ Module FiscalDevice
         Dim vat As Integer = Array.FindIndex(Rates, Function(r) Val(r) = Val(f(9)))
         If vat < 0 Then Return Refuse(39)
         Dim amount As Decimal = Math.Round(CDec(Val(f(6)) * Val(f(7))), 2)
-        If amount <= 0 Then Return Refuse(77)
+        If amount <= 0 Then Return Refuse(78)
         If Receipt Is Nothing Then
             Receipt = New StringBuilder
             ReceiptTotal = 0
