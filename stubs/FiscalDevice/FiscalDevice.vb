@@ -91,9 +91,7 @@ Module FiscalDevice
             If key Is Nothing Then Exit Sub
             Select Case key.Trim.ToUpper
                 Case "F"
-                    SyncLock Incoming
-                        SendFiscalMemory()
-                    End SyncLock
+                    SendFiscalMemory()
                 Case "N"
                     NoiseIn = True : NoiseOut = True
                 Case "Q"
@@ -225,8 +223,10 @@ Module FiscalDevice
                     If Not IsNumeric(f(i)) Then Return Refuse(5)
                 Next
                 Array.Copy(f, 1, Rates, 0, 5)
-                AddRecord(3, 4, CInt(Val(Rates(0)) * 100).ToString("0000"), CInt(Val(Rates(1)) * 100).ToString("0000"),
-                          CInt(Val(Rates(2)) * 100).ToString("0000"), CInt(Val(Rates(3)) * 100).ToString("0000"), Rates(4))
+                ' Rates A to D as digits with two implied decimals, rate E as kept.
+                Dim digits As New List(Of String)(From r In Rates.Take(4) Select CInt(Val(r) * 100).ToString("0000"))
+                digits.Add(Rates(4))
+                AddRecord(3, 4, digits.ToArray)
                 Return Reply()
             Case "3"
                 Return Sale(f)
@@ -338,8 +338,10 @@ Module FiscalDevice
         ZFiles.Add(files)
         Dim signature As String = BitConverter.ToString(SHA1.Create.ComputeHash(Latin.GetBytes(files(0)(1) & files(1)(1)))).Replace("-", "")
         Console.WriteLine("Z {0} SIGNATURE {1}", z, signature)
-        AddRecord(4, 5, DayReceipts.ToString, DayTotal.ToString("0.00"), DayVat(0).ToString("0.00"), DayVat(1).ToString("0.00"),
-                  DayVat(2).ToString("0.00"), DayVat(3).ToString("0.00"), DayVat(4).ToString("0.00"), DaySaleLines.ToString, DayPayments.ToString, files.Count.ToString)
+        Dim record As New List(Of String) From {DayReceipts.ToString, DayTotal.ToString("0.00")}
+        record.AddRange(From v In DayVat Select v.ToString("0.00"))
+        record.AddRange({DaySaleLines.ToString, DayPayments.ToString, files.Count.ToString})
+        AddRecord(4, 5, record.ToArray)
         AddRecord(5, 6, signature, files.Count.ToString)
         Journal = New StringBuilder
         DayReceipts = 0 : DaySaleLines = 0 : DayPayments = 0 : DayTotal = 0
@@ -381,8 +383,7 @@ Module FiscalDevice
             Next
         Next
         Dim data() As Byte = Encoding.GetEncoding(1253).GetBytes(text.ToString)
-        Port.Write(data, 0, data.Length)
-        Port.Flush()
+        Send(data)
         Console.WriteLine("fiscal memory sent: {0} bytes", data.Length)
     End Sub
 
