@@ -5,7 +5,7 @@
 #   fiscal-link.sh device [S|E] [serial] [model]  starts a device on a new link and prints the
 #                                                 port's name; its console stays the keypad
 #   fiscal-link.sh run COMMAND...                 runs COMMAND with the library preloaded,
-#                                                 MONO_IOMAP=all and, with no display, in Xvfb
+#                                                 MONO_IOMAP=all, in a display of its own (Xvfb)
 #   fiscal-link.sh start [S|E] [serial] [model]   builds the program and starts it with a device
 set -e
 stubs=$(cd "$(dirname "$0")" && pwd)
@@ -15,8 +15,6 @@ prepare() {
     gcc -shared -fPIC -o "$stubs/bin/ptyioctl.so" "$stubs/ptyioctl.c" -ldl
     dotnet build "$stubs/FiscalDevice" -o "$stubs/FiscalDevice/bin/out" -v q -nologo >/dev/null
     export LD_PRELOAD="$stubs/bin/ptyioctl.so" MONO_IOMAP=all
-    xvfb=""
-    [ -n "$DISPLAY" ] || xvfb="xvfb-run -a"
 }
 
 link() {
@@ -43,7 +41,7 @@ device)
 run)
     shift
     prepare
-    exec $xvfb "$@"
+    exec xvfb-run -a "$@"
     ;;
 start)
     shift
@@ -51,6 +49,6 @@ start)
     dotnet build "$stubs/../src" -o "$stubs/../src/bin/out" -v q -nologo
     link "$@"
     cd "$stubs/../src/bin/out"
-    $xvfb mono RALDADOR.exe
+    if [ -n "$DISPLAY" ]; then mono RALDADOR.exe; else xvfb-run -a mono RALDADOR.exe; fi
     ;;
 esac
