@@ -160,6 +160,8 @@ Public Class Rs232ZenlavexProtocol
             Return ("COMPORTCLOSED")
         End If
 
+        ' Nothing waiting reads as "", as ReadExisting gives on Windows; Mono's waits for a byte.
+        If m_Port.BytesToRead = 0 Then Return ""
         Return m_Port.ReadExisting
     End Function
 
