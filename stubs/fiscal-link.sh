@@ -5,8 +5,8 @@
 #   fiscal-link.sh device [S|E] [serial] [model]  starts a device on a new link and prints the
 #                                                 port's name; its console stays the keypad
 #   fiscal-link.sh run COMMAND...                 runs COMMAND with the library preloaded,
-#                                                 MONO_IOMAP=all, a UTF-8 locale, in a display of
-#                                                 its own (Xvfb)
+#                                                 MONO_IOMAP=all, the Greek locale
+#                                                 el_GR.ISO-8859-7, in a display of its own (Xvfb)
 #   fiscal-link.sh start [S|E] [serial] [model]   builds the program and starts it with a device
 set -e
 stubs=$(cd "$(dirname "$0")" && pwd)
@@ -15,7 +15,7 @@ prepare() {
     mkdir -p "$stubs/bin"
     gcc -shared -fPIC -o "$stubs/bin/ptyioctl.so" "$stubs/ptyioctl.c" -ldl
     dotnet build "$stubs/FiscalDevice" -o "$stubs/FiscalDevice/bin/out" -v q -nologo >/dev/null
-    export LD_PRELOAD="$stubs/bin/ptyioctl.so" MONO_IOMAP=all LC_ALL=C.UTF-8
+    export LD_PRELOAD="$stubs/bin/ptyioctl.so" MONO_IOMAP=all LC_ALL=el_GR.ISO-8859-7
 }
 
 link() {

@@ -21,7 +21,8 @@ Module FiscalDevice
     ' read buffer back out.
     Private Port, PortIn As FileStream
     Private ReadOnly Incoming As New BlockingCollection(Of Byte)
-    Private ReadOnly Latin As Encoding = Encoding.GetEncoding(28591)
+    ' The device's code page, Greek 1253, for what it gets, keeps, shows and sends.
+    Private ReadOnly Greek As Encoding = Encoding.GetEncoding(1253)
     Private Family As String = "S"
     Private Serial As String = "DCD12345678"
     Private Model As String = "FISCAL BOX DM 2000"
@@ -50,6 +51,8 @@ Module FiscalDevice
 
     Sub Main(ByVal args() As String)
         Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+        ' The console is the technician's terminal, which shows UTF-8 whatever the locale.
+        Console.OutputEncoding = New UTF8Encoding(False)
         If args.Length > 1 Then Family = args(1).ToUpper
         If args.Length > 2 Then Serial = args(2)
         If args.Length > 3 Then Model = args(3)
@@ -137,15 +140,15 @@ Module FiscalDevice
             b = NextByte(500)
         End While
         Dim data() As Byte = frame.ToArray
-        If b < 0 OrElse data.Length < 2 OrElse NoiseIn OrElse CheckSum(data, data.Length - 2) <> Val(Latin.GetString(data, data.Length - 2, 2)) Then
+        If b < 0 OrElse data.Length < 2 OrElse NoiseIn OrElse CheckSum(data, data.Length - 2) <> Val(Greek.GetString(data, data.Length - 2, 2)) Then
             NoiseIn = False
             Console.WriteLine("request refused: checksum")
             Send(NAK)
             Exit Sub
         End If
         Send(ACK)
-        Dim command As String = Latin.GetString(data, 0, data.Length - 2)
-        Console.WriteLine("< " & Encoding.UTF8.GetString(data, 0, data.Length - 2))
+        Dim command As String = Greek.GetString(data, 0, data.Length - 2)
+        Console.WriteLine("< " & command)
         Try
             Answer(Execute(command))
         Catch ex As IndexOutOfRangeException
@@ -157,8 +160,8 @@ Module FiscalDevice
     ''' exchange; any other byte already begins the next one and is kept for it.</summary>
     Private Sub Answer(ByVal body As String)
         Console.WriteLine("> " & body)
-        Dim data() As Byte = Latin.GetBytes(body & "/")
-        Dim check() As Byte = Latin.GetBytes(CheckSum(data, data.Length).ToString("00"))
+        Dim data() As Byte = Greek.GetBytes(body & "/")
+        Dim check() As Byte = Greek.GetBytes(CheckSum(data, data.Length).ToString("00"))
         For attempt = 1 To 3
             Dim sent() As Byte = CType(data.Clone, Byte())
             If NoiseOut Then sent(0) = sent(0) Xor CByte(1) : NoiseOut = False
@@ -316,7 +319,7 @@ Module FiscalDevice
             ReceiptTotal = 0
             ReceiptVat = New Decimal(4) {}
         End If
-        Receipt.AppendFormat("DEPT {0} {1:0.000} X {2:0.00} = {3:0.00} {4}" & vbCrLf, f(8), Val(f(6)), Val(f(7)), amount, "ABCDE"(vat))
+        Receipt.AppendFormat("{0} DEPT {1} {2:0.000} X {3:0.00} = {4:0.00} {5}" & vbCrLf, f(3), f(8), Val(f(6)), Val(f(7)), amount, "ABCDE"(vat))
         ReceiptTotal += amount
         ReceiptVat(vat) += amount
         DaySaleLines += 1
@@ -336,7 +339,7 @@ Module FiscalDevice
         Dim files As New List(Of String()) From {New String() {name & "a.txt", If(Journal.Length = 0, "NO SALES" & vbCrLf, Journal.ToString)},
                                                  New String() {name & "b.txt", totals.ToString}}
         ZFiles.Add(files)
-        Dim signature As String = BitConverter.ToString(SHA1.Create.ComputeHash(Latin.GetBytes(files(0)(1) & files(1)(1)))).Replace("-", "")
+        Dim signature As String = BitConverter.ToString(SHA1.Create.ComputeHash(Greek.GetBytes(files(0)(1) & files(1)(1)))).Replace("-", "")
         Console.WriteLine("Z {0} SIGNATURE {1}", z, signature)
         Dim record As New List(Of String) From {DayReceipts.ToString, DayTotal.ToString("0.00")}
         record.AddRange(From v In DayVat Select v.ToString("0.00"))
@@ -382,7 +385,7 @@ Module FiscalDevice
                 text.AppendFormat("{0} {1:0000} {2}" & vbCrLf, k, n, String.Join(" ", Records(k)(n)))
             Next
         Next
-        Dim data() As Byte = Encoding.GetEncoding(1253).GetBytes(text.ToString)
+        Dim data() As Byte = Greek.GetBytes(text.ToString)
         Send(data)
         Console.WriteLine("fiscal memory sent: {0} bytes", data.Length)
     End Sub

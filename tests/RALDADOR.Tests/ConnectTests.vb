@@ -57,7 +57,7 @@ Public Class ConnectTests
     Public Sub HeaderIsProgrammedCentredAndReadBack()
         Using device As New Device("S", "DCD12345678", "NCR6011"), form As Form1 = Open(device.Port)
             Press(form.Button4)
-            form.TextBox7.Text = "SHOP"
+            form.TextBox7.Text = "ΚΑΦΕ"
             form.CheckBox1.Checked = False
             form.CheckBox2.Checked = True
             form.TextBox9.Text = "AB"
@@ -66,13 +66,13 @@ Public Class ConnectTests
             Press(form.Button3)
             Assert.Equal("OK", form.StatusLbl.Text)
             ' NCR6011 prints 44 characters a line, half of them in double width and height.
-            Assert.NotNull(device.Shows("< H/2/" & Space(20) & "SHOP" & Space(20) & "/1//3/" & Space(10) & "AB" & Space(10) & "/1//"))
+            Assert.NotNull(device.Shows("< H/2/" & Space(20) & "ΚΑΦΕ" & Space(20) & "/1//3/" & Space(10) & "AB" & Space(10) & "/1//"))
 
             form.TextBox7.Text = ""
             form.CheckBox2.Checked = False
             Press(form.Button4)
             Press(form.Button4)
-            Assert.Equal("SHOP", form.TextBox7.Text)
+            Assert.Equal("ΚΑΦΕ", form.TextBox7.Text)
             Assert.True(form.CheckBox2.Checked)
             Assert.Equal("AB", form.TextBox9.Text)
             Assert.True(form.CheckBox10.Checked)

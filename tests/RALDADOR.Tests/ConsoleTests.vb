@@ -65,6 +65,7 @@ Public Class ConsoleTests
             Press(form.Button4)
             Press(form.Button13)
             Assert.Equal("00/00/01" & vbCrLf & "00/00/01" & vbCrLf & "00/00/01" & vbCrLf & "00/00/00" & vbCrLf, form.TextBox3.Text)
+            Assert.NotNull(device.Shows("< 3/S//ΤΜΗΜΑ #2///2.000/1.20/2/13/1"))
             Press(form.Button36)
             Assert.NotNull(device.Shows("< O/2/"))
             Assert.EndsWith("00/00/01" & vbCrLf & "00/00/00" & vbCrLf, form.TextBox3.Text)

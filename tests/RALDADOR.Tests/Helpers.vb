@@ -21,7 +21,8 @@ Friend Class Device
             folder = Path.GetDirectoryName(folder.TrimEnd("/"c))
         End While
         Dim info As New ProcessStartInfo("sh", String.Format("""{0}"" device {1}", Path.Combine(folder, "stubs", "fiscal-link.sh"), String.Join(" ", options))) With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
+            .StandardOutputEncoding = Text.Encoding.UTF8}
         Link = Process.Start(info)
         AddHandler Link.OutputDataReceived, Sub(s, e)
                                                 SyncLock Console

@@ -14,9 +14,10 @@ Public Class ReportTests
             Sell(form, "2.50")
             Press(form.Button7)
             Assert.Equal("Zreport Succesfully created", form.StatusLbl.Text)
-            Assert.Contains("DEPT 1 1.000 X 2.50 = 2.50 A", File.ReadAllText(ZFile(1, serial & "_0001_a.txt")))
-            Assert.Contains("TOTAL 2.50", File.ReadAllText(ZFile(1, serial & "_0001_b.txt")))
-            ' The signature asked about is the SHA-1 of the files, as the device has it.
+            Assert.Contains("ΤΜΗΜΑ #1 DEPT 1 1.000 X 2.50 = 2.50 A", File.ReadAllText(ZFile(1, serial & "_0001_a.txt"), Text.Encoding.Default))
+            Assert.Contains("TOTAL 2.50", File.ReadAllText(ZFile(1, serial & "_0001_b.txt"), Text.Encoding.Default))
+            ' The signature asked about is the SHA-1 of the files, Greek text included, as the device
+            ' has it.
             Dim signature As String = device.Shows("Z 1 SIGNATURE").Split(" "c)(3)
             Assert.Contains(signature, Assert.Single(dialogs.Said))
             Assert.NotNull(device.Shows("< x/2/0/"))
@@ -36,7 +37,7 @@ Public Class ReportTests
             form.EJ.Checked = True
             form.Ejno.Text = "1"
             Press(form.Button7)
-            Assert.Equal("NO SALES" & vbCrLf, File.ReadAllText(ZFile(1, serial & "_0001_a.txt")))
+            Assert.Equal("NO SALES" & vbCrLf, File.ReadAllText(ZFile(1, serial & "_0001_a.txt"), Text.Encoding.Default))
             Assert.Equal(3, dialogs.Said.Count)
             Assert.False(File.Exists(ZFile(2, serial & "_0002_a.txt")))
 
@@ -69,7 +70,7 @@ Public Class ReportTests
             Sell(form, "3.00")
             Press(form.Button7)
             Press(form.Button5)
-            Dim report As String = File.ReadAllText(Path.Combine(Application.StartupPath, "FMreports", serial & ".txt"))
+            Dim report As String = File.ReadAllText(Path.Combine(Application.StartupPath, "FMreports", serial & ".txt"), Text.Encoding.Default)
             Assert.Equal(report, dialogs.Report)
             Assert.Contains(Space(22) & "SHOP" & Space(22) & vbCrLf, report)
             Assert.Contains(" - A=06.00 - B=13.50 - Γ=23.00 - Δ=36.00 - Ε=0.00" & vbCrLf, report)
@@ -89,7 +90,7 @@ Public Class ReportTests
             Press(form.Button7)
             Press(form.Button5)
             Dim report As String = dialogs.Report
-            Assert.Equal(File.ReadAllText(Path.Combine(Application.StartupPath, "FMreports", serial & ".txt")), report)
+            Assert.Equal(File.ReadAllText(Path.Combine(Application.StartupPath, "FMreports", serial & ".txt"), Text.Encoding.Default), report)
             Dim signatures As String = report.Substring(report.IndexOf("ΥΠΟΓΡΑΦΕΣ ΗΜΕΡΑΣ"))
             Assert.Contains("ΜΕΓΙΣΤΟ ΑΠΟΘΗΚΕΥΣΗΣ    :3650", signatures.Substring(0, signatures.IndexOf("ΜΕΤΑΦΟΡΕΣ")))
             Assert.Contains(" - ΠΑΗΨ _c=" & device.Shows("Z 1 SIGNATURE").Split(" "c)(3), signatures)
@@ -118,8 +119,8 @@ Public Class ReportTests
             Assert.Equal("Start", form.Button10.Text)
             Dim saved As String = Assert.Single(Directory.GetFiles(Path.Combine(Application.StartupPath, "FMreports"), serial & "_*.txt"))
             Assert.Matches("_\d{14}\.txt$", saved)
-            Assert.Contains("FISCAL MEMORY " & serial, File.ReadAllText(saved))
-            Assert.Contains(" 0650 1300 2300 3600 0.00", File.ReadAllText(saved))
+            Assert.Contains("FISCAL MEMORY " & serial, File.ReadAllText(saved, Text.Encoding.Default))
+            Assert.Contains(" 0650 1300 2300 3600 0.00", File.ReadAllText(saved, Text.Encoding.Default))
         End Using
     End Sub
 
