@@ -770,11 +770,17 @@ Partial Public Class Form1
                     prgbar.Value = 0
                 End If
 
-                ' Any non-zero reply is simply polled again with no delay. Only a state-3 reply
-                ' ends this loop.
+                ' A device error code is polled again with no delay. A link failure (a code above
+                ' 149: no answer, or the port closed) or a state-3 reply ends this loop.
                 rv = SerPort.Command_Request("Q/", Reply)
 
                 If rv <> 0 Then
+
+                    If rv > 149 Then
+                        If exitflag Then fstream.Close()
+                        StatusLbl.Text = ErrorHnd(rv)
+                        Exit While
+                    End If
 
                 Else
 

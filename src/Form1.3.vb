@@ -29,6 +29,9 @@ Partial Public Class Form1
         ' whatever code page the PC uses. The file is created or truncated here, before the device
         ' has answered.
         Dim fs As New System.IO.StreamWriter(ReportFile, False, System.Text.Encoding.Default)
+        ' Using closes the file on every way out, a refused summary or a record that fails to parse
+        ' included.
+        Using fs
         ' "g/" returns the summary. A RetVal of 0 is treated as success, and any other value is
         ' shown as an error code below.
         RetVal = SerPort.Command_Request("g/", Reply)
@@ -61,7 +64,7 @@ Partial Public Class Form1
                         ECRLine = ParseSlash(Reply)
                         ' A reply shorter than the expected field count is skipped without output,
                         ' but it still advances the progress bar.
-                        If ECRLine.Length >= 17 Then
+                        If ECRLine.Length >= 18 Then
                             ' Field 6 is the Z number, padded to five digits. Field 4 is a
                             ' six-character date and field 5 a six-character time, each split into
                             ' two-character pairs, so "150324" prints as "15/03/24". Substring
@@ -92,7 +95,7 @@ Partial Public Class Form1
                     RetVal = SerPort.Command_Request(String.Format("r/1/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)
-                        If ECRLine.Length >= 6 Then
+                        If ECRLine.Length >= 7 Then
                             tempStr = tempStr & String.Format("ZNO : {0:00000}  --   {1}/{2}/{3}   {4}:{5}:{6}{7}", Val(ECRLine(6)), ECRLine(4).Substring(0, 2), ECRLine(4).Substring(2, 2), ECRLine(4).Substring(4, 2), ECRLine(5).Substring(0, 2), ECRLine(5).Substring(2, 2), ECRLine(5).Substring(4, 2), vbCrLf)
                         End If
                     End If
@@ -118,7 +121,7 @@ Partial Public Class Form1
                     RetVal = SerPort.Command_Request(String.Format("r/2/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)
-                        If ECRLine.Length >= 6 Then
+                        If ECRLine.Length >= 7 Then
                             tempStr = tempStr & String.Format("ZNO : {0:00000}  --   {1}/{2}/{3}   {4}:{5}:{6}{7}", Val(ECRLine(6)), ECRLine(4).Substring(0, 2), ECRLine(4).Substring(2, 2), ECRLine(4).Substring(4, 2), ECRLine(5).Substring(0, 2), ECRLine(5).Substring(2, 2), ECRLine(5).Substring(4, 2), vbCrLf)
                         End If
                     End If
@@ -142,7 +145,7 @@ Partial Public Class Form1
                     RetVal = SerPort.Command_Request(String.Format("r/4/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)
-                        If ECRLine.Length >= 11 Then
+                        If ECRLine.Length >= 12 Then
                             ' Fields 7 to 10 get a decimal point before their last two digits, so
                             ' "2300" prints as "23.00". Insert throws if a field has fewer than
                             ' two characters. Field 11 is printed unchanged.
@@ -169,7 +172,7 @@ Partial Public Class Form1
                     RetVal = SerPort.Command_Request(String.Format("r/5/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)
-                        If ECRLine.Length >= 16 Then
+                        If ECRLine.Length >= 17 Then
                             ' PadLeft right-aligns each value to a fixed width so the columns line
                             ' up across records. Longer values are not cut, and they push the rest
                             ' of the line to the right.
@@ -196,7 +199,7 @@ Partial Public Class Form1
                     RetVal = SerPort.Command_Request(String.Format("r/6/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)
-                        If ECRLine.Length >= 8 Then
+                        If ECRLine.Length >= 9 Then
                             ' Fields 7 and 8 are copied as received, with no padding or
                             ' formatting.
                             tempStr = tempStr & "ZNO : " & Val(ECRLine(6)).ToString("00000") & "  --   " & ECRLine(4).Substring(0, 2) & "/" & ECRLine(4).Substring(2, 2) & "/" & ECRLine(4).Substring(4, 2) & "   " & ECRLine(5).Substring(0, 2) & ":" & ECRLine(5).Substring(2, 2) & ":" & ECRLine(5).Substring(4, 2) & " - ΠΑΗΨ _c=" & ECRLine(7) & "  ΠΑΗΨ _d=" & ECRLine(8) & vbCrLf
@@ -222,7 +225,7 @@ Partial Public Class Form1
                     RetVal = SerPort.Command_Request(String.Format("r/7/{0:0000}/", i), Reply)
                     If RetVal = 0 Then
                         ECRLine = ParseSlash(Reply)
-                        If ECRLine.Length >= 6 Then
+                        If ECRLine.Length >= 8 Then
                             ' No line break here, because the transfer result is appended to the
                             ' same line below.
                             tempStr = tempStr & String.Format("ZNO : {0:00000}  --   {1}/{2}/{3}   {4}:{5}:{6} - ", Val(ECRLine(6)), ECRLine(4).Substring(0, 2), ECRLine(4).Substring(2, 2), ECRLine(4).Substring(4, 2), ECRLine(5).Substring(0, 2), ECRLine(5).Substring(2, 2), ECRLine(5).Substring(4, 2))
@@ -264,6 +267,7 @@ Partial Public Class Form1
             ' shown.
             StatusLbl.Text = "Error " & CStr(RetVal)
         End If
+        End Using
     End Sub
 
 #End Region

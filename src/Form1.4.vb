@@ -32,6 +32,9 @@ Partial Public Class Form1
 
     '#REPORT                    
     Dim file2 As New System.IO.StreamWriter(FRMfilename, False, System.Text.Encoding.Default)
+    ' Using closes the file on every way out, a refused summary or a record that fails to parse
+    ' included.
+    Using file2
     iBuff = SerPort.Command_Request("g/", Reply)
     If iBuff = 0 Then
       ' The reply holds five fields per section, starting at index 4: stored, maximum, damaged and
@@ -59,7 +62,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/0/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 17 Then
+            If Not result.Length < 18 Then
 
               ' Fields 4 and 5 are six-digit strings split into pairs, e.g. "123456" prints as
               ' "12/34/56". Field 6 goes through Val, so a blank number prints as 00000.
@@ -94,7 +97,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/1/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 6 Then
+            If Not result.Length < 7 Then
 
               str1 = str1 & "ZNO : " & Val(result(6)).ToString("00000") & "  --   " & result(4).Substring(0, 2) & "/" & result(4).Substring(2, 2) & "/" & result(4).Substring(4, 2) & "   " & result(5).Substring(0, 2) & ":" & result(5).Substring(2, 2) & ":" & result(5).Substring(4, 2) & vbCrLf
 
@@ -124,7 +127,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/2/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 6 Then
+            If Not result.Length < 7 Then
 
               str1 = str1 & "ZNO : " & Val(result(6)).ToString("00000") & "  --   " & result(4).Substring(0, 2) & "/" & result(4).Substring(2, 2) & "/" & result(4).Substring(4, 2) & "   " & result(5).Substring(0, 2) & ":" & result(5).Substring(2, 2) & ":" & result(5).Substring(4, 2) & vbCrLf
 
@@ -152,7 +155,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/3/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 11 Then
+            If Not result.Length < 12 Then
 
               ' Rates A to Δ get a decimal point before their last two digits, e.g. "2400" prints
               ' as "24.00". Rate Ε prints as received.
@@ -182,7 +185,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/4/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 16 Then
+            If Not result.Length < 17 Then
 
               ' PadLeft right-aligns each value to a fixed width (6, 10 or 4) so rows line up in
               ' the text file. Longer values are not cut.
@@ -212,7 +215,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/5/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 8 Then
+            If Not result.Length < 9 Then
 
               str1 = str1 & "ZNO : " & Val(result(6)).ToString("00000") & "  --   " & result(4).Substring(0, 2) & "/" & result(4).Substring(2, 2) & "/" & result(4).Substring(4, 2) & "   " & result(5).Substring(0, 2) & ":" & result(5).Substring(2, 2) & ":" & result(5).Substring(4, 2) & " - ΠΑΗΨ _c=" & result(7) & "  ΠΑΗΨ _d=" & result(8) & vbCrLf
 
@@ -240,7 +243,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/6/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 6 Then
+            If Not result.Length < 7 Then
 
               str1 = str1 & "ZNO : " & Val(result(6)).ToString("00000") & "  --   " & result(4).Substring(0, 2) & "/" & result(4).Substring(2, 2) & "/" & result(4).Substring(4, 2) & "   " & result(5).Substring(0, 2) & ":" & result(5).Substring(2, 2) & ":" & result(5).Substring(4, 2) & " - ΕΠΙΤΥΧΗΣ" & vbCrLf
 
@@ -268,7 +271,7 @@ Partial Public Class Form1
           iBuff = SerPort.Command_Request("r/7/" & ii.ToString("0000") & "/", Reply)
           If iBuff = 0 Then
             result = ParseSlash(Reply)
-            If Not result.Length < 6 Then
+            If Not result.Length < 7 Then
 
               str1 = str1 & "ZNO : " & Val(result(6)).ToString("00000") & "  --   " & result(4).Substring(0, 2) & "/" & result(4).Substring(2, 2) & "/" & result(4).Substring(4, 2) & "   " & result(5).Substring(0, 2) & ":" & result(5).Substring(2, 2) & ":" & result(5).Substring(4, 2) & " - ΑΝΕΠΙΤΥΧΗΣ" & vbCrLf
 
@@ -305,6 +308,7 @@ Partial Public Class Form1
       ' silently and still advances the progress count.
       StatusLbl.Text = "Error " & iBuff
     End If
+    End Using
 
   End Sub
   Private Function CheckBoxesGetStat(ByVal pos As Integer) As Integer
@@ -397,7 +401,7 @@ Partial Public Class Form1
   ''' <summary>
   ''' Pads text equally on both sides to centre it in the line width. Modes 3 and 4 get half the
   ''' width: 16 columns on an ECR, CPL / 2 otherwise. Other modes get 32 or CPL. Blank input returns
-  ''' an empty string.
+  ''' an empty string, and text as wide as the line or wider gets no padding.
   ''' </summary>
   Private Function CenterString(ByVal str As String, ByVal mode As Integer) As String
     Dim str2 As String = ""
@@ -412,7 +416,7 @@ Partial Public Class Form1
       If mode = 3 Or mode = 4 Then
         str2 = Trim(str)
         slen = str2.Length
-        If slen > 16 Then str2 = str.Substring(0, 16)
+        If slen > 16 Then str2 = str2.Substring(0, 16)
         slen = str2.Length
         ' "/" yields a Double, and the assignment rounds to even. With 13 characters, (16 - 13) /
         ' 2 = 1.5 becomes 2, giving 2 + 13 + 2 = 17 columns.
@@ -421,20 +425,20 @@ Partial Public Class Form1
         str2 = Trim(str)
         slen = str2.Length
         [cstr] = (32 - slen) / 2
-        If [cstr] > 32 Then [cstr] = 32
+        If [cstr] < 0 Then [cstr] = 0
       End If
     Else
       If mode = 3 Or mode = 4 Then
         str2 = Trim(str)
         slen = str2.Length
-        If slen > (CPL / 2) Then str2 = str.Substring(0, (CPL / 2))
+        If slen > (CPL / 2) Then str2 = str2.Substring(0, (CPL / 2))
         slen = str2.Length
         [cstr] = ((CPL / 2) - slen) / 2
       Else
         str2 = Trim(str)
         slen = str2.Length
         [cstr] = (CPL - slen) / 2
-        If [cstr] > (CPL) Then [cstr] = CPL
+        If [cstr] < 0 Then [cstr] = 0
       End If
     End If
 

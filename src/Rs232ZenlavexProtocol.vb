@@ -148,7 +148,8 @@ Public Class Rs232ZenlavexProtocol
                 End If
 
                 nowTime = Environment.TickCount
-            Loop Until nowTime > startTime + timeout
+            ' Elapsed time is taken modulo 2^32, so it stays right when TickCount wraps.
+            Loop Until ((CLng(nowTime) - startTime) And &HFFFFFFFFL) > timeout
 
         End If
 
@@ -188,7 +189,7 @@ Public Class Rs232ZenlavexProtocol
                 End If
 
                 nowTime = Environment.TickCount
-            Loop Until nowTime > startTime + timeout
+            Loop Until ((CLng(nowTime) - startTime) And &HFFFFFFFFL) > timeout
         End If
         Return False
     End Function
@@ -382,8 +383,8 @@ Public Class Rs232ZenlavexProtocol
 
         For i = 1 To s.Length
 
-            ' Waits for CTS with no timeout, whatever the Handshake setting.
-            While Not m_Port.CtsHolding
+            ' With RTS handshaking, waits for CTS with no timeout, as SendData does.
+            While m_Port.Handshake = Handshake.RequestToSend AndAlso Not m_Port.CtsHolding
             End While
 
             m_Port.Write(s.ToCharArray, i - 1, 1)
@@ -547,9 +548,10 @@ Public Class Rs232ZenlavexProtocol
     End Function
 
     ''' <summary>
-    ''' Runs the whole exchange: CAN, flush both buffers, ENQ and wait for ACK (up to 3 tries), then
-    ''' the framed request, then the framed reply. Returns the device error code, 222 if the port is
-    ''' closed and 255 on any link failure. reply is only assigned when a valid frame arrives.
+    ''' Runs the whole exchange: flush the output, CAN, flush the input, ENQ and wait for ACK (up to 3
+    ''' tries), then the framed request, then the framed reply. Returns the device error code, 222 if
+    ''' the port is closed and 255 on any link failure. reply is only assigned when a valid frame
+    ''' arrives.
     ''' </summary>
     Public Function Command_Request(ByVal S As String, ByRef reply As String) As Byte
         Dim res As Int16 = 0
@@ -565,8 +567,8 @@ DECISION:
         res = res + 1
 
         For attempts = 1 To 3
-            m_Port.Write(CAN)
             m_Port.DiscardOutBuffer()
+            m_Port.Write(CAN)
             m_Port.DiscardInBuffer()
             m_Port.Write(ENQ)
 

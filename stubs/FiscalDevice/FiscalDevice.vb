@@ -6,7 +6,8 @@
 ' Start: FiscalDevice.exe <device end> [family S|E] [serial] [model]
 ' Its console is its display and keypad: it shows each command and reply, the customer display
 ' and each Z report's signature; a line typed there is a key: F sends the fiscal memory as text
-' unasked, N puts noise on the next request and reply, Q switches the device off.
+' unasked, N puts noise on the next request and reply, E and a code (E147) refuses the next
+' request with that code, U pulls the cable out or plugs it back in, Q switches the device off.
 Imports System.Collections.Concurrent
 Imports System.Collections.Generic
 Imports System.IO
@@ -27,7 +28,8 @@ Module FiscalDevice
     Private Serial As String = "DCD12345678"
     Private Model As String = "FISCAL BOX DM 2000"
     Private Const Version As String = "1.00"
-    Private NoiseIn, NoiseOut As Boolean
+    Private NoiseIn, NoiseOut, Unplugged As Boolean
+    Private Fault As Integer
     Private Held As Integer = -1
 
     Private Header() As String = {"1", "", "1", "", "1", "", "1", "", "1", "", "1", "", "1", "", "1", ""}
@@ -84,7 +86,7 @@ Module FiscalDevice
         Do
             Dim b As Integer = PortIn.ReadByte()
             If b < 0 Then Exit Do
-            Incoming.Add(CByte(b))
+            If Not Unplugged Then Incoming.Add(CByte(b))
         Loop
     End Sub
 
@@ -97,8 +99,16 @@ Module FiscalDevice
                     SendFiscalMemory()
                 Case "N"
                     NoiseIn = True : NoiseOut = True
+                Case "U"
+                    Unplugged = Not Unplugged
+                    Console.WriteLine(If(Unplugged, "cable pulled", "cable plugged in"))
                 Case "Q"
                     Environment.Exit(0)
+                Case Else
+                    If key.Trim.ToUpper.StartsWith("E") AndAlso IsNumeric(key.Trim.Substring(1)) Then
+                        Fault = CInt(key.Trim.Substring(1))
+                        Console.WriteLine("next request refused: {0}", Fault)
+                    End If
             End Select
         Loop
     End Sub
@@ -149,6 +159,7 @@ Module FiscalDevice
         Send(ACK)
         Dim command As String = Greek.GetString(data, 0, data.Length - 2)
         Console.WriteLine("< " & command)
+        If Fault > 0 Then Answer(Refuse(Fault)) : Fault = 0 : Exit Sub
         Try
             Answer(Execute(command))
         Catch ex As IndexOutOfRangeException

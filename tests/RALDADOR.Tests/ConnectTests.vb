@@ -76,6 +76,18 @@ Public Class ConnectTests
             Assert.True(form.CheckBox2.Checked)
             Assert.Equal("AB", form.TextBox9.Text)
             Assert.True(form.CheckBox10.Checked)
+
+            ' A line wider than the printer's is sent with no padding, cut as any line is.
+            form.TextBox8.Text = New String("X"c, 50)
+            Press(form.Button3)
+            Assert.NotNull(device.Shows("/1/" & New String("X"c, 43) & "/"))
+        End Using
+        ' So is one wider than an ECR's 32.
+        Using ecr As New Device("E", "FGB00004321"), form As Form1 = Open(ecr.Port)
+            Press(form.Button4)
+            form.TextBox7.Text = New String("X"c, 40)
+            Press(form.Button3)
+            Assert.NotNull(ecr.Shows("< H/1/" & New String("X"c, 40) & "/"))
         End Using
     End Sub
 

@@ -44,6 +44,11 @@ Public Class ProtocolTests
             form.TextBox14.Text = "ΔΕΚΑ"
             Press(form.Button2)
             Assert.Equal("FIELDCHECK", form.StatusLbl.Text)
+            ' A code past the table's names is shown as its number.
+            device.Key("E147")
+            device.Shows("next request refused: 147")
+            Press(form.Button2)
+            Assert.Equal("147", form.StatusLbl.Text)
         End Using
     End Sub
 

@@ -21,6 +21,23 @@ Public Class ReportTests
             Dim signature As String = device.Shows("Z 1 SIGNATURE").Split(" "c)(3)
             Assert.Contains(signature, Assert.Single(dialogs.Said))
             Assert.NotNull(device.Shows("< x/2/0/"))
+
+            ' A cable pulled during a transfer ends it, shown as such, with the file closed.
+            ' It is pulled as the first file begins and goes back in 2 s later.
+            Sell(form, "1.00")
+            Dim pull As EventHandler = Sub()
+                                           If form.StatusLbl.Text.EndsWith("_0002_a.txt") Then
+                                               device.Key("U")
+                                               device.Shows("cable pulled")
+                                               Threading.Tasks.Task.Delay(2000).ContinueWith(Sub(t) device.Key("U"))
+                                           End If
+                                       End Sub
+            AddHandler form.StatusLbl.TextChanged, pull
+            Press(form.Button7)
+            Assert.Equal("Connection Problem.", form.StatusLbl.Text)
+            Assert.NotNull(device.Shows("cable plugged in"))
+            Using New StreamWriter(ZFile(2, serial & "_0002_a.txt"))
+            End Using
         End Using
     End Sub
 
@@ -63,6 +80,11 @@ Public Class ReportTests
         Dim serial As String = NewSerial("DCD")
         Using device As New Device("S", serial), form As Form1 = Open(device.Port), dialogs As New Dialogs(DialogResult.Yes)
             Press(form.Button4)
+            ' A refused summary is shown, and the report can be asked for again.
+            device.Key("E30")
+            device.Shows("next request refused: 30")
+            Press(form.Button5)
+            Assert.Equal("Error 30", form.StatusLbl.Text)
             form.TextBox7.Text = "SHOP"
             Press(form.Button3)
             form.TextBox14.Text = "13.50"
@@ -88,6 +110,10 @@ Public Class ReportTests
         Using device As New Device("E", serial), form As Form1 = Open(device.Port), dialogs As New Dialogs(DialogResult.OK, DialogResult.Yes)
             Press(form.Button4)
             Press(form.Button7)
+            device.Key("E30")
+            device.Shows("next request refused: 30")
+            Press(form.Button5)
+            Assert.Equal("Error 30", form.StatusLbl.Text)
             Press(form.Button5)
             Dim report As String = dialogs.Report
             Assert.Equal(File.ReadAllText(Path.Combine(Application.StartupPath, "FMreports", serial & ".txt"), Text.Encoding.Default), report)
