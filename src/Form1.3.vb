@@ -13,14 +13,12 @@ Partial Public Class Form1
     Private Sub ECR_RFM()
         Dim RetVal As Integer
         Dim tempStr As String = ""
-        Dim reportText As String = ""
         Dim LineArray() As String = Nothing
         Dim ECRLine() As String = Nothing
         ' One file per serial number in FMreports beside the executable. The False argument below
         ' overwrites any earlier report instead of appending.
         Dim ReportFile As String = String.Format("{0}\FMreports\{1}.txt", Application.StartupPath, SerialNo)
         Dim i As Integer
-        Dim recstr As String = ""
         Dim AllRecCount As Integer = 0
         Dim AllRecStep As Integer = 0
         Dim PercentStep As Integer = 0
@@ -265,7 +263,7 @@ Partial Public Class Form1
         Else
             ' The summary request failed, so no groups are read and only the numeric code is
             ' shown.
-            StatusLbl.Text = "Error " & CStr(RetVal)
+            StatusLbl.Text = "Error " & RetVal
         End If
         End Using
     End Sub

@@ -7,18 +7,16 @@ Partial Public Class Form1
 
 #Region "ADD HEADER"
   Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-    Dim iBuff As Integer = 0
+    Dim RetVal As Integer = 0
     Dim str1 As String = ""
-    Dim ln1 As String = ""
     Dim header() As String = Nothing
     Dim result() As String = Nothing
     ' The report file is named after the device serial number, under the application folder.
     Dim FRMfilename As String = Application.StartupPath & "\FMreports\" & SerialNo & ".txt"
     Dim ii As Integer
-    Dim s As String = ""
-    Dim ZgoTxens As Integer = 0
-    Dim ipercent1 As Integer = 0
-    Dim ix7 As Integer = 0
+    Dim AllRecCount As Integer = 0
+    Dim AllRecStep As Integer = 0
+    Dim PercentStep As Integer = 0
 
 
     StatusLbl.Text = "Ανάγνωση φορολογικής μνήμης. Παρακαλώ περιμένετε.."
@@ -35,16 +33,16 @@ Partial Public Class Form1
     ' Using closes the file on every way out, a refused summary or a record that fails to parse
     ' included.
     Using file2
-    iBuff = SerPort.Command_Request("g/", Reply)
-    If iBuff = 0 Then
+    RetVal = SerPort.Command_Request("g/", Reply)
+    If RetVal = 0 Then
       ' The reply holds five fields per section, starting at index 4: stored, maximum, damaged and
       ' valid counts. The next section starts five places on (4, 9, ... 39), so section k is read
       ' with "r/k/" and uses header(4 + 5k). The sum of the eight stored counts is the total
       ' number of records fetched and the progress denominator.
-      header = ParseSlash((Reply))
+      header = ParseSlash(Reply)
 
       '##number of transactions  CHECK IF EMPTY TRANSACTIONS
-      ZgoTxens = Val(header(4)) + Val(header(9)) + Val(header(14)) + Val(header(19)) + Val(header(24)) + Val(header(29)) + Val(header(34)) + Val(header(39))
+      AllRecCount = Val(header(4)) + Val(header(9)) + Val(header(14)) + Val(header(19)) + Val(header(24)) + Val(header(29)) + Val(header(34)) + Val(header(39))
       If Not header.Length = 0 Then
 
         'header
@@ -59,8 +57,8 @@ Partial Public Class Form1
         For ii = 0 To (Val(header(4)) - 1)
           ' The record index is zero-based and padded to four digits, e.g. ii = 7 sends
           ' "r/0/0007/".
-          iBuff = SerPort.Command_Request("r/0/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/0/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 18 Then
 
@@ -77,10 +75,10 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
+          AllRecStep = AllRecStep + 1
           ' Progress is records requested over the total of all sections, e.g. 10 of 40 gives 25.
           ' The Double result is rounded, so 2 of 3 gives 67.
-          prgbar.Value = (ipercent1 * 100) / ZgoTxens
+          prgbar.Value = (AllRecStep * 100) / AllRecCount
         Next ii
 
         str1 = str1 & "--                                                                                                 --" & vbCrLf
@@ -94,8 +92,8 @@ Partial Public Class Form1
         str1 = str1 & "ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :" & header(12) & vbCrLf
         str1 = str1 & "--                                                                                                 --" & vbCrLf
         For ii = 0 To (Val(header(9)) - 1)
-          iBuff = SerPort.Command_Request("r/1/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/1/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 7 Then
 
@@ -105,11 +103,11 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
+          AllRecStep = AllRecStep + 1
           ' The clamp keeps the value within the progress bar's 0 to 100 range.
-          ix7 = (ipercent1 * 100) / ZgoTxens
-          If ix7 > 100 Then ix7 = 100
-          prgbar.Value = ix7
+          PercentStep = (AllRecStep * 100) / AllRecCount
+          If PercentStep > 100 Then PercentStep = 100
+          prgbar.Value = PercentStep
         Next ii
 
 
@@ -124,8 +122,8 @@ Partial Public Class Form1
         str1 = str1 & "ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :" & header(17) & vbCrLf
         str1 = str1 & "--                                                                                                 --" & vbCrLf
         For ii = 0 To (Val(header(14)) - 1)
-          iBuff = SerPort.Command_Request("r/2/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/2/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 7 Then
 
@@ -135,10 +133,10 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
-          ix7 = (ipercent1 * 100) / ZgoTxens
-          If ix7 > 100 Then ix7 = 100
-          prgbar.Value = ix7
+          AllRecStep = AllRecStep + 1
+          PercentStep = (AllRecStep * 100) / AllRecCount
+          If PercentStep > 100 Then PercentStep = 100
+          prgbar.Value = PercentStep
         Next ii
 
         str1 = str1 & "--                                                                                                 --" & vbCrLf
@@ -152,8 +150,8 @@ Partial Public Class Form1
         str1 = str1 & "ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :" & header(22) & vbCrLf
         str1 = str1 & "--                                                                                                 --" & vbCrLf
         For ii = 0 To (Val(header(19)) - 1)
-          iBuff = SerPort.Command_Request("r/3/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/3/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 12 Then
 
@@ -165,10 +163,10 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
-          ix7 = (ipercent1 * 100) / ZgoTxens
-          If ix7 > 100 Then ix7 = 100
-          prgbar.Value = ix7
+          AllRecStep = AllRecStep + 1
+          PercentStep = (AllRecStep * 100) / AllRecCount
+          If PercentStep > 100 Then PercentStep = 100
+          prgbar.Value = PercentStep
         Next ii
 
         str1 = str1 & "--                                                                                                 --" & vbCrLf
@@ -182,8 +180,8 @@ Partial Public Class Form1
         str1 = str1 & "ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :" & header(27) & vbCrLf
         str1 = str1 & "--                                                                                                 --" & vbCrLf
         For ii = 0 To (Val(header(24)) - 1)
-          iBuff = SerPort.Command_Request("r/4/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/4/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 17 Then
 
@@ -195,10 +193,10 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
-          ix7 = (ipercent1 * 100) / ZgoTxens
-          If ix7 > 100 Then ix7 = 100
-          prgbar.Value = ix7
+          AllRecStep = AllRecStep + 1
+          PercentStep = (AllRecStep * 100) / AllRecCount
+          If PercentStep > 100 Then PercentStep = 100
+          prgbar.Value = PercentStep
         Next ii
 
         str1 = str1 & "--                                                                                                 --" & vbCrLf
@@ -212,8 +210,8 @@ Partial Public Class Form1
         str1 = str1 & "ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :" & header(32) & vbCrLf
         str1 = str1 & "--                                                                                                 --" & vbCrLf
         For ii = 0 To (Val(header(29)) - 1)
-          iBuff = SerPort.Command_Request("r/5/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/5/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 9 Then
 
@@ -223,10 +221,10 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
-          ix7 = (ipercent1 * 100) / ZgoTxens
-          If ix7 > 100 Then ix7 = 100
-          prgbar.Value = ix7
+          AllRecStep = AllRecStep + 1
+          PercentStep = (AllRecStep * 100) / AllRecCount
+          If PercentStep > 100 Then PercentStep = 100
+          prgbar.Value = PercentStep
         Next ii
 
         str1 = str1 & "--                                                                                                 --" & vbCrLf
@@ -240,8 +238,8 @@ Partial Public Class Form1
         str1 = str1 & "ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :" & header(37) & vbCrLf
         str1 = str1 & "--                                                                                                 --" & vbCrLf
         For ii = 0 To (Val(header(34)) - 1)
-          iBuff = SerPort.Command_Request("r/6/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/6/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 7 Then
 
@@ -251,10 +249,10 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
-          ix7 = (ipercent1 * 100) / ZgoTxens
-          If ix7 > 100 Then ix7 = 100
-          prgbar.Value = ix7
+          AllRecStep = AllRecStep + 1
+          PercentStep = (AllRecStep * 100) / AllRecCount
+          If PercentStep > 100 Then PercentStep = 100
+          prgbar.Value = PercentStep
         Next ii
 
 
@@ -268,8 +266,8 @@ Partial Public Class Form1
         str1 = str1 & "ΣΩΣΤΕΣ ΕΓΓΡΑΦΕΣ        :" & header(42) & vbCrLf
         str1 = str1 & "--                                                                                                 --" & vbCrLf
         For ii = 0 To (Val(header(39)) - 1)
-          iBuff = SerPort.Command_Request("r/7/" & ii.ToString("0000") & "/", Reply)
-          If iBuff = 0 Then
+          RetVal = SerPort.Command_Request("r/7/" & ii.ToString("0000") & "/", Reply)
+          If RetVal = 0 Then
             result = ParseSlash(Reply)
             If Not result.Length < 7 Then
 
@@ -279,10 +277,10 @@ Partial Public Class Form1
 
           End If
 
-          ipercent1 = ipercent1 + 1
-          ix7 = (ipercent1 * 100) / ZgoTxens
-          If ix7 > 100 Then ix7 = 100
-          prgbar.Value = ix7
+          AllRecStep = AllRecStep + 1
+          PercentStep = (AllRecStep * 100) / AllRecCount
+          If PercentStep > 100 Then PercentStep = 100
+          prgbar.Value = PercentStep
         Next ii
 
 
@@ -306,7 +304,7 @@ Partial Public Class Form1
     Else
       ' Only this branch reports a failed "g/" request. A failed record request is skipped
       ' silently and still advances the progress count.
-      StatusLbl.Text = "Error " & iBuff
+      StatusLbl.Text = "Error " & RetVal
     End If
     End Using
 
@@ -407,7 +405,7 @@ Partial Public Class Form1
     Dim str2 As String = ""
     Dim str3 As String = ""
     Dim slen As Integer = 0
-    Dim [cstr] As Integer = 0
+    Dim spaces As Integer = 0
 
 
     If Trim(str) = "" Then Return ""
@@ -420,12 +418,12 @@ Partial Public Class Form1
         slen = str2.Length
         ' "/" yields a Double, and the assignment rounds to even. With 13 characters, (16 - 13) /
         ' 2 = 1.5 becomes 2, giving 2 + 13 + 2 = 17 columns.
-        [cstr] = (16 - slen) / 2
+        spaces = (16 - slen) / 2
       Else
         str2 = Trim(str)
         slen = str2.Length
-        [cstr] = (32 - slen) / 2
-        If [cstr] < 0 Then [cstr] = 0
+        spaces = (32 - slen) / 2
+        If spaces < 0 Then spaces = 0
       End If
     Else
       If mode = 3 Or mode = 4 Then
@@ -433,17 +431,17 @@ Partial Public Class Form1
         slen = str2.Length
         If slen > (CPL / 2) Then str2 = str2.Substring(0, (CPL / 2))
         slen = str2.Length
-        [cstr] = ((CPL / 2) - slen) / 2
+        spaces = ((CPL / 2) - slen) / 2
       Else
         str2 = Trim(str)
         slen = str2.Length
-        [cstr] = (CPL - slen) / 2
-        If [cstr] < 0 Then [cstr] = 0
+        spaces = (CPL - slen) / 2
+        If spaces < 0 Then spaces = 0
       End If
     End If
 
-    ' With CPL = 32 and "SHOP", cstr = 14 and the result is 14 + 4 + 14 = 32 characters.
-    str3 = Space([cstr]) & str2 & Space([cstr])
+    ' With CPL = 32 and "SHOP", spaces = 14 and the result is 14 + 4 + 14 = 32 characters.
+    str3 = Space(spaces) & str2 & Space(spaces)
     ' Rounding can overshoot by one. CPL = 32 with 29 characters gives 1.5, rounded to 2, so 33
     ' characters, which are cut here to 31.
     If str3.Length > CPL Then str3 = str3.Substring(0, CPL - 1)
@@ -479,14 +477,12 @@ Partial Public Class Form1
     65, 69, 79, 151, 72, 73, 89}
 
     For ix = 0 To str.Length - 1
-      ' 0 To 61 covers exactly the 62 table entries, so changing either table means changing this
-      ' bound.
-      For jx = 0 To 61
+      For jx = 0 To gr.Length - 1
         If str(ix) = gr(jx) Then
           str(ix) = gr737(jx)
           ' Stops the inner loop at the first match. A byte already replaced from gr737 is then
           ' never compared with the remaining gr entries and remapped a second time.
-          jx = 62 'exit
+          jx = gr.Length 'exit
         End If
       Next
     Next
@@ -494,10 +490,7 @@ Partial Public Class Form1
     Return str
   End Function
   Private Sub SetHeader()
-    Dim ln1 As String = ""
-    Dim strVat As String = ""
-    Dim header() As String = Nothing
-    Dim iBuff As Integer
+    Dim RetVal As Integer
     Dim str As String = ""
 
 
@@ -514,11 +507,11 @@ Partial Public Class Form1
     str += String.Format("{0}/{1}/", CheckBoxesGetStat(8), CenterString(TextBox18.Text, CheckBoxesGetStat(8)))
 
 
-    iBuff = SerPort.Command_Request("H/" & str, Reply)
-    If iBuff = 0 Then
+    RetVal = SerPort.Command_Request("H/" & str, Reply)
+    If RetVal = 0 Then
       StatusLbl.Text = "OK"
     Else
-      StatusLbl.Text = "Error :" & ErrorHnd(iBuff)
+      StatusLbl.Text = "Error :" & ErrorHnd(RetVal)
     End If
   End Sub
 
@@ -527,10 +520,7 @@ Partial Public Class Form1
   ''' ECRType itself.
   ''' </summary>
   Private Sub SetHeaderECR()
-    Dim ln1 As String = ""
-    Dim strVat As String = ""
-    Dim header() As String = Nothing
-    Dim iBuff As Integer
+    Dim RetVal As Integer
     Dim str As String = ""
 
 
@@ -544,11 +534,11 @@ Partial Public Class Form1
     str += String.Format("{0}/{1}/", CheckBoxesGetStat(8), CenterString(TextBox18.Text, CheckBoxesGetStat(8)))
 
 
-    iBuff = SerPort.Command_Request("H/" & str, Reply)
-    If iBuff = 0 Then
+    RetVal = SerPort.Command_Request("H/" & str, Reply)
+    If RetVal = 0 Then
       StatusLbl.Text = "OK"
     Else
-      StatusLbl.Text = "Error :" & ErrorHnd(iBuff)
+      StatusLbl.Text = "Error :" & ErrorHnd(RetVal)
     End If
   End Sub
   Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
