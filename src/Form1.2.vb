@@ -500,8 +500,8 @@ Partial Public Class Form1
         ' The port is closed on both branches, so a connect always starts from a closed port.
         Me.SerPort.ClosePort()
 
-        ' bfl is the connected flag. This button toggles between disconnect and connect.
-        If bfl = True Then
+        ' This button toggles between disconnect and connect.
+        If Connected = True Then
             Button4.Text = "Σύνδεση"
             ProductRef.Text = ""
             Aprovald.Text = ""
@@ -511,7 +511,7 @@ Partial Public Class Form1
 
             Ddate.Text = "__/__/____"
             Ttime.Text = "__:__:__"
-            bfl = False
+            Connected = False
 
         Else
 
@@ -533,7 +533,7 @@ Partial Public Class Form1
                 StatusLbl.Text = "Αδυναμία σύνδεσης συσκευής"
 
             Else
-                bfl = True
+                Connected = True
                 Button4.Text = "Αποσύνδεση"
                 ' FindModel must run before the visibility block below. It is what sets
                 ' WithoutHeaderButtons and ECRType for this device.

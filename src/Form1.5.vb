@@ -17,13 +17,13 @@ Partial Public Class Form1
     ''' later name.
     ''' </summary>
     Private Function ErrorHnd(ByVal err As Integer) As String
-        Dim crr() As String = {"OK", "NUMFIELDS", "FIELDLONG", "FIELDSMALL", "FIELDSIZE", "FIELDCHECK", "BADREQ", "FISCRECNO", "FISCFILEERR", "PRNTYPE", "DAYOPEN", "NORTCJUMPER", "RTCDATA", "NORECORDS", "BUSY", "NOMOREHEADERS", "INPROGRESS", "NOTOPEN", "SIGNDATAERR", "SIGNERR", "NEEDZ", "ZNOTFOUND", "ZRECORDBAD", "INTOMENU", "DAYLIMIT", "PAPEREND", "PRINTEROFFLINE", "FISCALOFFLINE", "FATALERR", "FISCALFULL", "NODATA", "NOSIGNATURE", "BATTERYBAD", "RECOVEROPEN", "NORESET", "RTCERROR", "CMDERR_JUPERON", "CMDERR_INVSALEOP", "CMDERR_DPTINDEXERR", "CMDERR_VATRATE", "CMDERR_PAYMENTINDEXERR", "CMDERR_PRINTERTIMEOUT", "CMDERR_HEADUP", "CMDERR_SLIPNOTREADY", "CMDERR_HEADERROR", "CMDERR_FROMSENSOR", "CMDERR_READSENSOR", "CMDERR_NOTENDREADLEGAL", "CMDERR_NOTENDREADILEGAL", "CMDERR_WRONGILEGALNUMBER", "CMDERR_FLASHERROR", "CMDERR_NOTFOUNDRECEIPT", "CMDERR_NOMOREILEGALRECEIP", "CMDERR_NOTSTARTREAD", "CMDERR_NOTFINISHREADRECEIPTDATA", "CMDERR_ENDREADFLAS", "CMDERR_HWTRAYAGAN", "CMDERR_NOTSTARTREADFLASH", "CMDERR_NOTFOUNDOPENDAY", "CMDERR_NOMOREINRECEIPTLINES", "CMDERR_NOTTRANSFERFLASH", "CMDERR_PRINTERDISCONECT", "CMDERR_TRANSACTIONINPROGRES", "CMDERR_TRANSACTIONNOTOPEN", "CMDERR_TRANSACTIONISOPEN", "CMDERR_NOMOREVAT", "CMDERR_CASHINOPEN", "CMDERR_CASHOUTOPEN", "CMDERR_INPAYMENT", "CMDERR_NOZERODM", "CMDERR_MAXDISCOUNTINVAT", "CMDERR_MAXDMINTRANSTOTAL", "CMDERR_NOTEQUALDMGETSUM", "CMDERR_NEGATIVEVATSALES", "CMDERR_MUSTCLOSETRANSACTION", "CMDERR_FLASHFULL", "CMDERR_NOZEROVAT", "CMDERR_NOSANEVATRATE", "CMDERR_NOSALESZEROPRICE", "CMDERR_NODATAFORPRNX", "CMDERR_WORNIGDATE", "CMDERR_FLASSTOPWORK", "CMDERR_NOTVALIDPLU", "CMDERR_INVALIDCATEGORI", "CMDERR_INVALIDDPTS", "CMDERR_BMPDATAERR", "CMDERR_CUTERERROR", "CMDERR_READFLASH", "CMDERR_NOTCANTPAYMENT", "CMDERR_NOZEROPAYMENT", "CMDERR_NOTINPAYMENT", "CMDERR_BARCODEDATA", "CMDERR_BMPDATAERR", "CMDERR_CLERKINDEXERR", "CMDERR_CLERKPASSERR", "CMDERR_PRICERROR", "CMDERR_INVDMTYPE", "CMDERR_DMINDEXERR", "CMDERR_NOMORESALES", "CMDERR_BATERY", "CMDERR_CLERKACC", "CMDERR_BAUDRAID", "CMDERR_QTY", "CMDERR_INTICKET", "CMDERR_INACTICKET", "CMDERR_DMLIMIT", "CMDERR_BLANKDESCR", "CMDERR_BARCNO", "CMDERR_NEGRECTOT", "CMDERR_CLIENTINDEXERR", "CMDERR_DBCLIENTNOTFOUND", "CMDERR_PAYMENTNORESTO", "CMDERR_PAYMENTINSAMOUNT", "CMDERR_SAMEHEADER", "CMDERR_INERROR", "CMDERR_RECLIMIT", "CMDERR_DAYLIMIT", "CMDERR_FISCAL_COMM", "CMDERR_NANDFULL", "CMDERR_WRONG_AFM", "CMDERR_EMPTY_EJ", "CMDERR_INVIP", "CMDERR_INVREFUND", "CMDERR_INVVOID", "CMDERR_AMOUNTLIMIT", "CMDERR_NULLHEADER", "CMDERR_INACTCLERK", "CMDERR_NOTRANS", "CMDERR_PROGR_AFM", "CMDERR_FORMATSD", "CMDERR_TIME", "CMDERR_ACCESSTEXNIKOS", "CMDERR_EJ_CANNOTOPEN", "CMDERR_EJ_CANNOTWRITE", "CMDERR_EJ_CANNOTREAD", "CMDERR_WRONG_AES_CODE", "CMDERR_WRONGCOUPON", "CMDERR_ETH_COM", "CMDERR_AES_GEN", "CMDERR_DELFOLDERS", "CMDERR_SLIPERROR", "CMDERR_SLIPNOTPAPER", "CMDERR_SLIP_LATER", "CMDERR_FISCAL_BLANK", "CMDERR_SET_INV_ROW", "CMDERR_HEADER_FM"}
+        Dim errorNames() As String = {"OK", "NUMFIELDS", "FIELDLONG", "FIELDSMALL", "FIELDSIZE", "FIELDCHECK", "BADREQ", "FISCRECNO", "FISCFILEERR", "PRNTYPE", "DAYOPEN", "NORTCJUMPER", "RTCDATA", "NORECORDS", "BUSY", "NOMOREHEADERS", "INPROGRESS", "NOTOPEN", "SIGNDATAERR", "SIGNERR", "NEEDZ", "ZNOTFOUND", "ZRECORDBAD", "INTOMENU", "DAYLIMIT", "PAPEREND", "PRINTEROFFLINE", "FISCALOFFLINE", "FATALERR", "FISCALFULL", "NODATA", "NOSIGNATURE", "BATTERYBAD", "RECOVEROPEN", "NORESET", "RTCERROR", "CMDERR_JUPERON", "CMDERR_INVSALEOP", "CMDERR_DPTINDEXERR", "CMDERR_VATRATE", "CMDERR_PAYMENTINDEXERR", "CMDERR_PRINTERTIMEOUT", "CMDERR_HEADUP", "CMDERR_SLIPNOTREADY", "CMDERR_HEADERROR", "CMDERR_FROMSENSOR", "CMDERR_READSENSOR", "CMDERR_NOTENDREADLEGAL", "CMDERR_NOTENDREADILEGAL", "CMDERR_WRONGILEGALNUMBER", "CMDERR_FLASHERROR", "CMDERR_NOTFOUNDRECEIPT", "CMDERR_NOMOREILEGALRECEIP", "CMDERR_NOTSTARTREAD", "CMDERR_NOTFINISHREADRECEIPTDATA", "CMDERR_ENDREADFLAS", "CMDERR_HWTRAYAGAN", "CMDERR_NOTSTARTREADFLASH", "CMDERR_NOTFOUNDOPENDAY", "CMDERR_NOMOREINRECEIPTLINES", "CMDERR_NOTTRANSFERFLASH", "CMDERR_PRINTERDISCONECT", "CMDERR_TRANSACTIONINPROGRES", "CMDERR_TRANSACTIONNOTOPEN", "CMDERR_TRANSACTIONISOPEN", "CMDERR_NOMOREVAT", "CMDERR_CASHINOPEN", "CMDERR_CASHOUTOPEN", "CMDERR_INPAYMENT", "CMDERR_NOZERODM", "CMDERR_MAXDISCOUNTINVAT", "CMDERR_MAXDMINTRANSTOTAL", "CMDERR_NOTEQUALDMGETSUM", "CMDERR_NEGATIVEVATSALES", "CMDERR_MUSTCLOSETRANSACTION", "CMDERR_FLASHFULL", "CMDERR_NOZEROVAT", "CMDERR_NOSANEVATRATE", "CMDERR_NOSALESZEROPRICE", "CMDERR_NODATAFORPRNX", "CMDERR_WORNIGDATE", "CMDERR_FLASSTOPWORK", "CMDERR_NOTVALIDPLU", "CMDERR_INVALIDCATEGORI", "CMDERR_INVALIDDPTS", "CMDERR_BMPDATAERR", "CMDERR_CUTERERROR", "CMDERR_READFLASH", "CMDERR_NOTCANTPAYMENT", "CMDERR_NOZEROPAYMENT", "CMDERR_NOTINPAYMENT", "CMDERR_BARCODEDATA", "CMDERR_BMPDATAERR", "CMDERR_CLERKINDEXERR", "CMDERR_CLERKPASSERR", "CMDERR_PRICERROR", "CMDERR_INVDMTYPE", "CMDERR_DMINDEXERR", "CMDERR_NOMORESALES", "CMDERR_BATERY", "CMDERR_CLERKACC", "CMDERR_BAUDRAID", "CMDERR_QTY", "CMDERR_INTICKET", "CMDERR_INACTICKET", "CMDERR_DMLIMIT", "CMDERR_BLANKDESCR", "CMDERR_BARCNO", "CMDERR_NEGRECTOT", "CMDERR_CLIENTINDEXERR", "CMDERR_DBCLIENTNOTFOUND", "CMDERR_PAYMENTNORESTO", "CMDERR_PAYMENTINSAMOUNT", "CMDERR_SAMEHEADER", "CMDERR_INERROR", "CMDERR_RECLIMIT", "CMDERR_DAYLIMIT", "CMDERR_FISCAL_COMM", "CMDERR_NANDFULL", "CMDERR_WRONG_AFM", "CMDERR_EMPTY_EJ", "CMDERR_INVIP", "CMDERR_INVREFUND", "CMDERR_INVVOID", "CMDERR_AMOUNTLIMIT", "CMDERR_NULLHEADER", "CMDERR_INACTCLERK", "CMDERR_NOTRANS", "CMDERR_PROGR_AFM", "CMDERR_FORMATSD", "CMDERR_TIME", "CMDERR_ACCESSTEXNIKOS", "CMDERR_EJ_CANNOTOPEN", "CMDERR_EJ_CANNOTWRITE", "CMDERR_EJ_CANNOTREAD", "CMDERR_WRONG_AES_CODE", "CMDERR_WRONGCOUPON", "CMDERR_ETH_COM", "CMDERR_AES_GEN", "CMDERR_DELFOLDERS", "CMDERR_SLIPERROR", "CMDERR_SLIPNOTPAPER", "CMDERR_SLIP_LATER", "CMDERR_FISCAL_BLANK", "CMDERR_SET_INV_ROW", "CMDERR_HEADER_FM"}
         ' Codes above 149 are reported as a link failure instead of being looked up in the table.
         If err > 149 Then Return "Connection Problem."
         ' A code past the table's last name is shown as its number.
-        If err >= crr.Length Then Return CStr(err)
+        If err >= errorNames.Length Then Return CStr(err)
 
-        Return (crr(err))
+        Return (errorNames(err))
 
     End Function
 
@@ -107,7 +107,7 @@ Partial Public Class Form1
                 ' Each line is sent as its own command in file order. A failed line does not stop
                 ' the replay; its reply is logged and the next line is sent.
                 ret = Me.SendCmd(line)
-                Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+                Me.TextBox3.Text += (ret + vbCrLf)
                 line = tr.ReadLine
             End While
         End Using
@@ -118,7 +118,7 @@ Partial Public Class Form1
     ''' nothing sent, so blank script lines only add an empty line to the log.
     ''' </summary>
     Private Function SendCmd(ByVal Data As String) As String     'sends RS232 command and shows result to the form
-        Dim err As String
+        Dim err As Integer
         '-if command is empty then quit
         If Data = "" Then Return ""
         '-add endcommand for compatib
@@ -149,7 +149,7 @@ Partial Public Class Form1
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Dim ret As String
         ret = Me.SendCmd(Me.TextBox1.Text)
-        Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (ret + vbCrLf)
         Me.TextBox5.Text = ret
     End Sub
 
@@ -221,7 +221,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private bfl As Boolean = False
+    Private Connected As Boolean = False
 
     Private Sub EJ_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EJ.CheckedChanged
         If EJ.Checked Then
@@ -241,10 +241,10 @@ Partial Public Class Form1
         ' Sends the payment and then the second command, in that order. The second is sent even if
         ' the first fails, because SendCmd only reports status.
         ret = Me.SendCmd("5/1/ΜΕΤΡΗΤΑ//0/")
-        Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (ret + vbCrLf)
         Me.TextBox5.Text = ret
         ret = Me.SendCmd("O/1/")
-        Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (ret + vbCrLf)
         Me.TextBox5.Text = ret
     End Sub
 
@@ -308,7 +308,7 @@ Partial Public Class Form1
         ' Fields are positional and separated by "/", so the empty fields between slashes must be
         ' kept. A decimal comma from the keypad is changed to a dot before sending.
         Reply = SendCmd("3/S//ΤΜΗΜΑ #1///1.000/" + Me.TextBox6.Text.Replace(",", ".") + "/1/6.00/1")
-        Me.TextBox3.Text += (Reply + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (Reply + vbCrLf)
         Me.TextBox5.Text = Reply
 
     End Sub
@@ -316,21 +316,21 @@ Partial Public Class Form1
     Private Sub Button31_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button31.Click
         Department = 2
         Reply = SendCmd("3/S//ΤΜΗΜΑ #2///1.000/" + Me.TextBox6.Text.Replace(",", ".") + "/2/13/1")
-        Me.TextBox3.Text += (Reply + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (Reply + vbCrLf)
         Me.TextBox5.Text = Reply
     End Sub
 
     Private Sub Button32_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button32.Click
         Department = 3
         Reply = SendCmd("3/S//ΤΜΗΜΑ #3///1.000/" + Me.TextBox6.Text.Replace(",", ".") + "/3/23/1")
-        Me.TextBox3.Text += (Reply + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (Reply + vbCrLf)
         Me.TextBox5.Text = Reply
     End Sub
 
     Private Sub Button33_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button33.Click
         Department = 4
         Reply = SendCmd("3/S//ΤΜΗΜΑ #4///1.000/" + Me.TextBox6.Text.Replace(",", ".") + "/4/36/1")
-        Me.TextBox3.Text += (Reply + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (Reply + vbCrLf)
         Me.TextBox5.Text = Reply
     End Sub
 
@@ -343,7 +343,7 @@ Partial Public Class Form1
             line = tr.ReadLine
             While Not (line Is Nothing)
                 ret = Me.SendCmd(line)
-                Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+                Me.TextBox3.Text += (ret + vbCrLf)
                 line = tr.ReadLine
             End While
         End Using
@@ -357,7 +357,7 @@ Partial Public Class Form1
             line = tr.ReadLine
             While Not (line Is Nothing)
                 ret = Me.SendCmd(line)
-                Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+                Me.TextBox3.Text += (ret + vbCrLf)
                 line = tr.ReadLine
             End While
         End Using
@@ -370,20 +370,20 @@ Partial Public Class Form1
             line = tr.ReadLine
             While Not (line Is Nothing)
                 ret = Me.SendCmd(line)
-                Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+                Me.TextBox3.Text += (ret + vbCrLf)
                 line = tr.ReadLine
             End While
         End Using
         ' Sent after the script finishes even if some of its lines failed.
         ret = Me.SendCmd("O/2/")
-        Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (ret + vbCrLf)
 
     End Sub
 
     Private Sub Button15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
         Dim ret As String
         ret = Me.SendCmd("L/2/")
-        Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+        Me.TextBox3.Text += (ret + vbCrLf)
     End Sub
 
     Private Sub Button37_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button37.Click
@@ -394,7 +394,7 @@ Partial Public Class Form1
             line = tr.ReadLine
             While Not (line Is Nothing)
                 ret = Me.SendCmd(line)
-                Me.TextBox3.Text += (ret + Chr(13) + Chr(10))
+                Me.TextBox3.Text += (ret + vbCrLf)
                 line = tr.ReadLine
             End While
         End Using
