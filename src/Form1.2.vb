@@ -643,24 +643,15 @@ Partial Public Class Form1
 
         Dim fstream As StreamWriter
         Dim rv As Integer
-        Dim totinfo As String
-        Dim liminfo As String
         Dim Zinfo() As String
         Dim Zpath As String
-        Dim Zfname As String
-        Dim exitmain As Integer
         Dim exitloop As Integer
-        Dim rvinc As Boolean = False
-        Dim exitflag As Boolean = False
+        Dim writingFile As Boolean = False
         Dim oldstatus As String = StatusLbl.Text
 
-        totinfo = ""
-        liminfo = ""
         Zinfo = Nothing
         Zpath = ""
-        Zfname = ""
 
-        exitmain = 0
         exitloop = 0
 
         If ECRType = True Then
@@ -728,7 +719,6 @@ Partial Public Class Form1
                         ' Zinfo(4) requires the "A/" reply to have at least five slash-separated
                         ' fields; a shorter reply throws here.
                         Zpath = String.Format("{0}\Zreports\{1}", Application.StartupPath, Trim(Zinfo(4)))
-                        Zfname = String.Format("{0}\Zreports\{1}", Application.StartupPath, Trim(Zinfo(4)))
 
                     End If
 
@@ -739,7 +729,6 @@ Partial Public Class Form1
                 ElseIf rv = 128 Then
 
                     MsgBox("Εκδοση μηδενικού Ζ.")
-                    rvinc = True
 
                 Else
 
@@ -753,7 +742,6 @@ Partial Public Class Form1
             Dim sha1new As New SHA1CryptoServiceProvider
             Dim fhash() As Byte = Nothing
             Dim sigstring As String = ""
-            Dim oldsig As String = ""
 
 
             StatusLbl.Text = "Έκδοση αναφοράς Ζ. Παρακαλώ περιμένετε..."
@@ -777,7 +765,7 @@ Partial Public Class Form1
                 If rv <> 0 Then
 
                     If rv > 149 Then
-                        If exitflag Then fstream.Close()
+                        If writingFile Then fstream.Close()
                         StatusLbl.Text = ErrorHnd(rv)
                         Exit While
                     End If
@@ -818,7 +806,6 @@ Partial Public Class Form1
 
                             End If
 
-                            Zpath = String.Format("{0}\Zreports\Z-{1}\{2}", Application.StartupPath, Trim(Zinfo(4)), Trim(Zinfo(5)))
 redo:
                             ' Passing False overwrites an existing file of the same name.
                             ' Encoding.Default writes in the system ANSI code page, not UTF-8.
@@ -838,20 +825,20 @@ redo:
                             ' Lets the status label repaint, since this loop keeps the UI thread
                             ' busy.
                             Application.DoEvents()
-                            exitflag = True
+                            writingFile = True
 
 
                         Case 2
 
                             fstream.Close()
-                            exitflag = False
+                            writingFile = False
 
 
                         Case 3
 
                             fstream.Close()
                             StatusLbl.Text = "Zreport Succesfully created"
-                            exitflag = False
+                            writingFile = False
                             sha1new.TransformFinalBlock(New Byte() {}, 0, 0)
                             sigstring = BitConverter.ToString(sha1new.Hash).Replace("-", "")
 
@@ -867,7 +854,6 @@ redo:
 
                         Case 1
 
-                            Zinfo = ParseSlash(Reply)
                             If Zinfo(4).Length > 299 Then
 
                                 fstream.Write(Zinfo(4))

@@ -84,9 +84,6 @@ Partial Public Class Form1
     Private Sub SetVAT()
 
         Dim CMDRes As Integer
-        Dim tmpstr As String = ""
-        Dim Status As String = ""
-        Dim Res() As String = Nothing
         Dim vatstr As String
 
         ' With no open port, the rates are not sent and the status label keeps its old text.
@@ -112,8 +109,6 @@ Partial Public Class Form1
     Private Sub GetVAT()
 
         Dim CMDRes As Integer
-        Dim tmpstr As String = ""
-        Dim Status As String = ""
         Dim Res() As String = Nothing
 
         If SerPort.IsPortOpened = False Then
@@ -146,8 +141,6 @@ Partial Public Class Form1
 
     Private Sub GetHeader()
 
-        Dim Res2 As String = ""
-        Dim Status As String = ""
         Dim Res() As String = Nothing
 
         If SerPort.IsPortOpened = False Then
