@@ -17,8 +17,8 @@ Public Class Rs232ZenlavexProtocol
     Private CAN As String = Chr(&H18)
 
     Private buff As Int32
-    Private MessFL As Integer = 0
-    Private MessFL1 As Integer = 0
+    Private CtsPolls As Integer = 0
+    Private CtsPollsBytes As Integer = 0
 
     Private PrnMessage As String = "Device not responding." & vbCrLf & "Please check the device and reprint."
     Private ErrorCode, DevStat, AppStat As Byte
@@ -252,21 +252,21 @@ Public Class Rs232ZenlavexProtocol
                 ' call returns False.
                 If m_Port.Handshake = Handshake.RequestToSend Then
                     Do
-                        MessFL += 1
-                        If MessFL < 5000 Then 'wait constantly
+                        CtsPolls += 1
+                        If CtsPolls < 5000 Then 'wait constantly
                         Else
                             ' Wrapping to 2005 keeps the counter from reaching 2000 again in the
                             ' same wait.
-                            MessFL = 2005
+                            CtsPolls = 2005
                         End If
-                        If MessFL = 2000 Then
+                        If CtsPolls = 2000 Then
                             byteread = False
                         End If
                     Loop Until m_Port.CtsHolding
 
                     ' The counter is shared across calls, so it is reset after each wait.
-                    If MessFL <> 0 Then
-                        MessFL = 0
+                    If CtsPolls <> 0 Then
+                        CtsPolls = 0
                     End If
                 End If
 
@@ -309,18 +309,18 @@ Public Class Rs232ZenlavexProtocol
                 ' Same CTS wait as the String overload, with its own counter.
                 If m_Port.Handshake = Handshake.RequestToSend Then
                     Do
-                        MessFL1 += 1
-                        If MessFL1 < 5000 Then 'wait constantly
+                        CtsPollsBytes += 1
+                        If CtsPollsBytes < 5000 Then 'wait constantly
                         Else
-                            MessFL1 = 2005
+                            CtsPollsBytes = 2005
                         End If
-                        If MessFL1 = 2000 Then
+                        If CtsPollsBytes = 2000 Then
                             byteread = False
                         End If
                     Loop Until m_Port.CtsHolding
 
-                    If MessFL1 <> 0 Then
-                        MessFL1 = 0
+                    If CtsPollsBytes <> 0 Then
+                        CtsPollsBytes = 0
                     End If
                 End If
 
@@ -346,7 +346,7 @@ Public Class Rs232ZenlavexProtocol
 
     Public Sub PrinterStatus()
         Dim bB As Byte
-        Dim ripose() As Byte
+        Dim bits() As Byte
         Dim sB() As Byte = {16, 4, 1}
 
         SputC(sB)
@@ -357,9 +357,9 @@ Public Class Rs232ZenlavexProtocol
         ' The reply is read only if a byte arrives within 2000 ms. Otherwise the sub returns with
         ' nothing read.
         bB = m_Port.ReadByte
-        ripose = Byte2Bin(bB)
+        bits = Byte2Bin(bB)
 
-        If ripose(3) > 0 Then
+        If bits(3) > 0 Then
             'Print OK
         Else
             'Print Problems
@@ -448,7 +448,7 @@ Public Class Rs232ZenlavexProtocol
     ''' </summary>
     Public Function sendrequest(ByVal s() As Byte) As Byte
         Dim i As Integer
-        Dim SCHECK As Object = 0
+        Dim SCHECK As Integer = 0
         Dim chk As String
         Dim attempts As Integer
         Dim reading As Char
@@ -483,7 +483,7 @@ Public Class Rs232ZenlavexProtocol
 
     Public Function sendrequest(ByVal s As String) As Byte
         Dim i As Integer
-        Dim SCHECK As Object = 0
+        Dim SCHECK As Integer = 0
         Dim chk As String
         Dim attempts As Integer
         Dim reading As Char
@@ -554,17 +554,17 @@ Public Class Rs232ZenlavexProtocol
     ''' arrives.
     ''' </summary>
     Public Function Command_Request(ByVal S As String, ByRef reply As String) As Byte
-        Dim res As Int16 = 0
+        Dim passes As Int16 = 0
         Dim attempts, ss As Int16
-        Dim scheck, sk As String
+        Dim scheck As Integer, sk As String
         Dim kar, kar2 As Char
-        Dim s2, g2 As String
+        Dim s2, frame As String
 
         If Not m_Port.IsOpen Then Return 222
-' Jumping back here repeats the exchange from CAN/ENQ. res counts the passes, but only the code 14
+' Jumping back here repeats the exchange from CAN/ENQ. passes counts them, but only the code 14
 ' retry checks it.
 DECISION:
-        res = res + 1
+        passes = passes + 1
 
         For attempts = 1 To 3
             m_Port.DiscardOutBuffer()
@@ -595,7 +595,7 @@ cont1:
             ' Bytes other than STX are skipped without using up an attempt, and each read waits up
             ' to 5 s.
             If kar = STX Then
-                g2 = ""
+                frame = ""
 
                 Do
                     If waitc(5000) = False Then
@@ -606,23 +606,23 @@ cont1:
                     kar2 = Chr(m_Port.ReadByte)
 
                     If kar2 <> ETX Then
-                        g2 = g2 + kar2
+                        frame = frame + kar2
                     End If
                 Loop While kar2 <> ETX
 
                 ' A frame shorter than 8 chars gets a NAK and costs one of the 3 attempts.
-                If Len(g2) < 8 Then
+                If Len(frame) < 8 Then
                     m_Port.Write(NAK)
                     GoTo cont2
                 End If
 
                 ' The last two payload chars are the decimal checksum of everything before them,
                 ' computed like sendrequest: a running sum mod 256, then mod 100.
-                sk = Microsoft.VisualBasic.Right(g2, 2)
+                sk = Microsoft.VisualBasic.Right(frame, 2)
                 scheck = 0
 
-                For ss = 1 To Len(g2) - 2
-                    s2 = Mid(g2, ss, 1)
+                For ss = 1 To Len(frame) - 2
+                    s2 = Mid(frame, ss, 1)
                     scheck = scheck + Asc(s2)
                     scheck = scheck Mod 256
                 Next
@@ -637,17 +637,17 @@ cont1:
                     ' read at positions 1, 4 and 7 as two hex digits each. For example "01/A0/00"
                     ' gives ErrorCode 1, DevStat 160 and AppStat 0. A field that is not hex throws
                     ' FormatException out of this method.
-                    g2 = Mid(g2, 1, Len(g2) - 3)
-                    ErrorCode = Convert.ToInt32((Mid(g2, 1, 2)), 16)
-                    DevStat = Convert.ToInt32((Mid(g2, 4, 2)), 16)
-                    AppStat = Convert.ToInt32((Mid(g2, 7, 2)), 16)
+                    frame = Mid(frame, 1, Len(frame) - 3)
+                    ErrorCode = Convert.ToInt32(Mid(frame, 1, 2), 16)
+                    DevStat = Convert.ToInt32(Mid(frame, 4, 2), 16)
+                    AppStat = Convert.ToInt32(Mid(frame, 7, 2), 16)
 
                     ' A longer payload is returned raw. Otherwise the three fields are rebuilt as
                     ' "EE/DD/AA".
-                    If Len(g2) > 8 Then
-                        reply = g2
+                    If Len(frame) > 8 Then
+                        reply = frame
                     Else
-                        reply = String.Format("{0}/{1}/{2}", Mid(g2, 1, 2), Mid(g2, 4, 2), Mid(g2, 7, 2))
+                        reply = String.Format("{0}/{1}/{2}", Mid(frame, 1, 2), Mid(frame, 4, 2), Mid(frame, 7, 2))
 
                     End If
 
@@ -656,7 +656,7 @@ cont1:
                     If ErrorCode = 26 Then 'print out of paper
                         GoTo DECISION
 
-                    ElseIf ErrorCode = 14 And res < 3 Then 'Y2K Firmware updating
+                    ElseIf ErrorCode = 14 And passes < 3 Then 'Y2K Firmware updating
                         GoTo DECISION
 
                     Else
